@@ -7,7 +7,8 @@ Public Class frmNVAII
     Dim FileLocations As New ArrayList
 
     ''' <summary>
-    ''' Paths are added in the order default, Fallout.ini, FalloutPrefs.ini, always three entries.
+    ''' Paths are added in the order default, Fallout.ini, FalloutPrefs.ini; a file the player
+    ''' does not pick in the dialog is left out and asked for again at the next start.
     ''' Found paths are kept in settings, so later runs skip detection.
     ''' </summary>
     Public Sub GetFileLocations()
@@ -20,9 +21,10 @@ Public Class frmNVAII
             ' asking the player.
             If My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Bethesda Softworks\FalloutNV", "Installed Path", Nothing) = "" Then
                 MessageBox.Show("I can't find Fallout_Default.ini, please select it in the following window. The one in the Fallout New Vegas directory.", "Something went wrong!", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                ofdSelector.ShowDialog()
-                My.Settings.fallout_default = ofdSelector.FileName.ToString
-                FileLocations.Add(My.Settings.fallout_default)
+                If ofdSelector.ShowDialog() = DialogResult.OK Then
+                    My.Settings.fallout_default = ofdSelector.FileName.ToString
+                    FileLocations.Add(My.Settings.fallout_default)
+                End If
             Else
                 My.Settings.fallout_default = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Bethesda Softworks\FalloutNV", "Installed Path", Nothing) & "\Fallout_Default.ini"
                 FileLocations.Add(My.Settings.fallout_default)
@@ -34,9 +36,10 @@ Public Class frmNVAII
         If My.Settings.fallout = "" Then
             If (Not System.IO.File.Exists(UserFolder & "Fallout.ini")) Then
                 MessageBox.Show("I can't find Fallout.ini, please select it in the following window. The one in the Fallout New Vegas directory.", "Something went wrong!", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                ofdSelector.ShowDialog()
-                My.Settings.fallout = ofdSelector.FileName.ToString
-                FileLocations.Add(My.Settings.fallout)
+                If ofdSelector.ShowDialog() = DialogResult.OK Then
+                    My.Settings.fallout = ofdSelector.FileName.ToString
+                    FileLocations.Add(My.Settings.fallout)
+                End If
             Else
                 My.Settings.fallout = UserFolder & "Fallout.ini"
                 FileLocations.Add(My.Settings.fallout)
@@ -49,9 +52,10 @@ Public Class frmNVAII
         If My.Settings.falloutprefs = "" Then
             If (Not System.IO.File.Exists(UserFolder & "FalloutPrefs.ini")) Then
                 MessageBox.Show("I can't find FalloutPrefs.ini, please select it in the following window. The one in the Fallout New Vegas directory.", "Something went wrong!", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                ofdSelector.ShowDialog()
-                My.Settings.falloutprefs = ofdSelector.FileName.ToString
-                FileLocations.Add(My.Settings.falloutprefs)
+                If ofdSelector.ShowDialog() = DialogResult.OK Then
+                    My.Settings.falloutprefs = ofdSelector.FileName.ToString
+                    FileLocations.Add(My.Settings.falloutprefs)
+                End If
             Else
                 My.Settings.falloutprefs = UserFolder & "FalloutPrefs.ini"
                 FileLocations.Add(My.Settings.falloutprefs)
@@ -99,14 +103,16 @@ Public Class frmNVAII
         Dim isloaded As Boolean = False
 
         ' Only Fallout_Default.ini is read to decide whether the entry is active. Any line
-        ' containing the name counts.
-        Reader = New IO.StreamReader(My.Settings.fallout_default.ToString)
-        While Not Reader.EndOfStream
-            If Reader.ReadLine.Contains("Fallout - AII-FNV!.bsa") Then
-                isloaded = True
-            End If
-        End While
-        Reader.Close()
+        ' containing the name counts. When the player picked none, Activate is offered.
+        If My.Settings.fallout_default <> "" Then
+            Reader = New IO.StreamReader(My.Settings.fallout_default.ToString)
+            While Not Reader.EndOfStream
+                If Reader.ReadLine.Contains("Fallout - AII-FNV!.bsa") Then
+                    isloaded = True
+                End If
+            End While
+            Reader.Close()
+        End If
 
         If isloaded = True Then
             btnValidate.Enabled = False

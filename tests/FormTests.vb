@@ -33,14 +33,15 @@ Public Class FormTests
         Program.Settings.falloutprefs = Paths(2)
     End Sub
 
-    ' Runs action while a timer closes every message box and file dialog it opens; returns their captions.
-    Private Shared Function Answer(action As Action) As List(Of String)
+    ' Runs action while a timer closes every message box and file dialog it opens, through its
+    ' accept button when pick is set; returns their captions.
+    Private Shared Function Answer(action As Action, Optional pick As Boolean = False) As List(Of String)
         Dim captions As New List(Of String)
         Using timer As New Timer With {.Interval = 50}
             AddHandler timer.Tick, Sub()
                                        For Each dialog In Application.OpenForms.Cast(Of Form).Where(Function(f) TypeOf f IsNot frmNVAII).ToList()
                                            captions.Add(dialog.Text)
-                                           dialog.Close()
+                                           If pick AndAlso dialog.AcceptButton IsNot Nothing Then dialog.AcceptButton.PerformClick() Else dialog.Close()
                                        Next
                                    End Sub
             timer.Start()
@@ -89,14 +90,20 @@ Public Class FormTests
         Assert.True(New FileInfo(UserFolder & "Fallout.ini").IsReadOnly)
     End Sub
 
-    <Fact>
-    Public Sub Job2_AsksForEachFileWhenNoneIsFound()
+    ' A cancelled dialog saves no path, and the window still opens.
+    <Theory>
+    <InlineData(True)>
+    <InlineData(False)>
+    Public Sub Job2_AsksForEachFileWhenNoneIsFound(pick As Boolean)
+        MakeFiles("SArchiveList=A.bsa")
         Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\Bethesda Softworks\FalloutNV", False)
         Form.CleanFiles()
         Form.ofdSelector.FileName = Paths(0)
-        Dim captions = Answer(AddressOf Form.GetFileLocations)
+        Dim captions = Answer(AddressOf Form.Show, pick)
         Assert.Equal(3, captions.Where(Function(c) c = "Something went wrong!").Count())
-        Assert.Equal({Paths(0), Paths(0), Paths(0)}, {Program.Settings.fallout_default, Program.Settings.fallout, Program.Settings.falloutprefs})
+        Dim picked = If(pick, Paths(0), "")
+        Assert.Equal({picked, picked, picked}, {Program.Settings.fallout_default, Program.Settings.fallout, Program.Settings.falloutprefs})
+        Assert.False(Form.btnDeactivate.Enabled)
     End Sub
 
     <Fact>
