@@ -22,7 +22,7 @@ Public Class frmNVAII
             If My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Bethesda Softworks\FalloutNV", "Installed Path", Nothing) = "" Then
                 MessageBox.Show("I can't find Fallout_Default.ini, please select it in the following window. The one in the Fallout New Vegas directory.", "Something went wrong!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 If ofdSelector.ShowDialog() = DialogResult.OK Then
-                    My.Settings.fallout_default = ofdSelector.FileName.ToString
+                    My.Settings.fallout_default = ofdSelector.FileName
                     FileLocations.Add(My.Settings.fallout_default)
                 End If
             Else
@@ -37,7 +37,7 @@ Public Class frmNVAII
             If (Not System.IO.File.Exists(UserFolder & "Fallout.ini")) Then
                 MessageBox.Show("I can't find Fallout.ini, please select it in the following window. The one in the Fallout New Vegas directory.", "Something went wrong!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 If ofdSelector.ShowDialog() = DialogResult.OK Then
-                    My.Settings.fallout = ofdSelector.FileName.ToString
+                    My.Settings.fallout = ofdSelector.FileName
                     FileLocations.Add(My.Settings.fallout)
                 End If
             Else
@@ -53,7 +53,7 @@ Public Class frmNVAII
             If (Not System.IO.File.Exists(UserFolder & "FalloutPrefs.ini")) Then
                 MessageBox.Show("I can't find FalloutPrefs.ini, please select it in the following window. The one in the Fallout New Vegas directory.", "Something went wrong!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 If ofdSelector.ShowDialog() = DialogResult.OK Then
-                    My.Settings.falloutprefs = ofdSelector.FileName.ToString
+                    My.Settings.falloutprefs = ofdSelector.FileName
                     FileLocations.Add(My.Settings.falloutprefs)
                 End If
             Else
@@ -105,7 +105,7 @@ Public Class frmNVAII
         ' Only Fallout_Default.ini is read to decide whether the entry is active. Any line
         ' containing the name counts. When the player picked none, Activate is offered.
         If My.Settings.fallout_default <> "" Then
-            Reader = New IO.StreamReader(My.Settings.fallout_default.ToString)
+            Reader = New IO.StreamReader(My.Settings.fallout_default)
             While Not Reader.EndOfStream
                 If Reader.ReadLine.Contains("Fallout - AII-FNV!.bsa") Then
                     isloaded = True
